@@ -19,7 +19,7 @@ Module EMLExtractor
     Public Function ExtractZipFile(ByVal sFileWithPath As String) As Boolean
         Try
             MyConsole.WriteLine(STRINGS.MainFoundZipFile & sFileWithPath)
-            Using archive As System.IO.Compression.ZipArchive = IO.Compression.ZipFile.OpenRead(sFileWithPath)
+            Using archive As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.OpenRead(sFileWithPath)
                 ' Archives with at most three entries are unpacked next to the zip file; with four
                 ' or more, for example "C:\out\pack.zip", they go into a new folder "C:\out\pack".
                 ' Any failure, including an entry whose file already exists, ends in the catch and
