@@ -103,11 +103,11 @@ Module MyArgsSwitches
             End If
 
             If theArg.Equals("--desklink") OrElse theArg.Equals("-dl") Then
-                MyOptions.bRecursive = True
+                MyOptions.bDesktopLink = True
                 MyOptions.AddOrUpdateAppSettings("DesktopLink", "1")
                 MyConsole.WriteLine(STRINGS.OptionLinkOnDesktop & MyOptions.GetAutoDesktopLinkState)
             ElseIf theArg.Equals("--nolink") OrElse theArg.Equals("-nl") Then
-                MyOptions.bRecursive = False
+                MyOptions.bDesktopLink = False
                 MyOptions.AddOrUpdateAppSettings("DesktopLink", "0")
                 MyConsole.WriteLine(STRINGS.OptionLinkOnDesktop & MyOptions.GetAutoDesktopLinkState)
             End If

@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 5 and 15: what a run on .eml files saves, prints and logs.</summary>
+''' <summary>Jobs 1 to 6 and 15: what a run on .eml files saves, prints and logs.</summary>
 Public Class ExtractTests
 
     <Fact>
@@ -74,6 +74,16 @@ Public Class ExtractTests
             Assert.False(File.Exists(Path.Combine(s.Work, "mail/inner.bin")))
             Assert.False(File.Exists(Path.Combine(s.Work, "mail/small.zip.e0.txt")))
             Assert.False(Directory.Exists(Path.Combine(s.Work, "mail/big")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NoLink_LeavesRecursionOn()
+        Using s As New Sandbox()
+            s.WriteMail("mail", "body", Sandbox.Zip("small.zip", 1))
+            Dim r = s.Run("-nl", "mail.eml")
+            Assert.Contains("Shortcut created on desktop => OFF", r.Out)
+            Assert.Equal("entry 0", s.ReadWork("mail/small.zip.e0.txt"))
         End Using
     End Sub
 
