@@ -50,7 +50,7 @@ Public Class ExtractTests
             WriteNestedMail(s)
             Dim r = s.Run("-r", "mail.eml")
             Assert.Contains("Auto recursive extract => ON", r.Out)
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/fwd.eml")))
+            Assert.True(s.HasFile("mail/fwd.eml"))
             Assert.Equal(New Byte() {7, 7}, File.ReadAllBytes(Path.Combine(s.Work, "mail/inner.bin")))
             Assert.Contains("inner body", s.ReadWork("mail/fwd.txt"))
             For i = 0 To 2
@@ -69,10 +69,10 @@ Public Class ExtractTests
             WriteNestedMail(s)
             Dim r = s.Run("-nr", "mail.eml")
             Assert.Contains("Auto recursive extract => OFF", r.Out)
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/fwd.eml")))
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/small.zip")))
-            Assert.False(File.Exists(Path.Combine(s.Work, "mail/inner.bin")))
-            Assert.False(File.Exists(Path.Combine(s.Work, "mail/small.zip.e0.txt")))
+            Assert.True(s.HasFile("mail/fwd.eml"))
+            Assert.True(s.HasFile("mail/small.zip"))
+            Assert.False(s.HasFile("mail/inner.bin"))
+            Assert.False(s.HasFile("mail/small.zip.e0.txt"))
             Assert.False(Directory.Exists(Path.Combine(s.Work, "mail/big")))
         End Using
     End Sub
@@ -94,14 +94,14 @@ Public Class ExtractTests
                         Sandbox.Attachment("keep.pdf", {3}))
             Dim r = s.Run("-sj", "mail.eml")
             Assert.Contains("Skipped junk file: smime.p7s", r.Out)
-            Assert.False(File.Exists(Path.Combine(s.Work, "mail/smime.p7s")))
-            Assert.False(File.Exists(Path.Combine(s.Work, "mail/meta.xml")))
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/keep.pdf")))
+            Assert.False(s.HasFile("mail/smime.p7s"))
+            Assert.False(s.HasFile("mail/meta.xml"))
+            Assert.True(s.HasFile("mail/keep.pdf"))
             Assert.Contains("Extracted files are n. 3", r.Out)
 
             r = s.Run("-ns", "mail.eml")
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/smime.p7s")))
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/meta.xml")))
+            Assert.True(s.HasFile("mail/smime.p7s"))
+            Assert.True(s.HasFile("mail/meta.xml"))
             Assert.Contains("Extracted files are n. 5", r.Out)
         End Using
     End Sub
@@ -111,12 +111,12 @@ Public Class ExtractTests
         Using s As New Sandbox()
             s.WriteMail("mail", "body")
             s.Run("-cs", "mail.eml")
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/mail.txt")))
-            Assert.False(File.Exists(Path.Combine(s.Work, "mail.txt")))
+            Assert.True(s.HasFile("mail/mail.txt"))
+            Assert.False(s.HasFile("mail.txt"))
 
             s.Run("-nd", "mail.eml")
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail.txt")))
-            Assert.False(File.Exists(Path.Combine(s.Work, "mail/mail_1.txt")))
+            Assert.True(s.HasFile("mail.txt"))
+            Assert.False(s.HasFile("mail/mail_1.txt"))
         End Using
     End Sub
 
@@ -128,7 +128,7 @@ Public Class ExtractTests
             Assert.Equal(0, r.Code)
             Assert.DoesNotContain("found ", r.Out)
             Assert.DoesNotContain("Attachment saved to", r.Out)
-            Assert.True(File.Exists(Path.Combine(s.Work, "mail/a.bin")))
+            Assert.True(s.HasFile("mail/a.bin"))
             Dim log = File.ReadAllText(Path.Combine(s.AppDir, "uneml_log.txt"))
             Assert.Contains("found  Mimepart - Content-Type: application/octet-stream", log)
             Assert.Contains("Attachment saved to: Content-Type: text/plain", log)

@@ -89,6 +89,10 @@ Public Class Sandbox
         Return Attachment(fileName, ms.ToArray())
     End Function
 
+    Public Function HasFile(relative As String) As Boolean
+        Return File.Exists(Path.Combine(Work, relative))
+    End Function
+
     Public Function ReadWork(relative As String) As String
         Return File.ReadAllText(Path.Combine(Work, relative))
     End Function
