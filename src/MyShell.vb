@@ -23,8 +23,8 @@ Module MyShell
     ''' <summary>
     ''' Passes each argument's file-name part to Directory.GetFiles as a search pattern, so * and ?
     ''' work in the name only: "mail\*.eml" yields every .eml in mail. Matches keep argument order.
-    ''' An argument matching nothing adds nothing, and a file matched by two arguments appears
-    ''' twice.
+    ''' An argument matching nothing, or naming a folder that does not exist, adds nothing, and a
+    ''' file matched by two arguments appears twice.
     ''' </summary>
     Function ExpandFilePaths(ByVal args() As String) As List(Of String)
         Dim ret As New List(Of String)
@@ -37,6 +37,7 @@ Module MyShell
             End If
 
             Dim fp = System.IO.Path.GetFileName(a)
+            If Not Directory.Exists(path) Then Continue For
             Dim fls = Directory.GetFiles(path, fp)
 
             For Each f In fls
@@ -53,26 +54,27 @@ Module MyShell
     ''' shell execution with the OPEN verb on Windows, minimized, in the file's folder.
     ''' </summary>
     Sub ShellOpen(ByVal aFile As String)
-        Dim p As New Process
-        p.StartInfo.UseShellExecute = False
+        Using p As New Process
+            p.StartInfo.UseShellExecute = False
 
-        If (System.Runtime.InteropServices.RuntimeInformation.IsOSPlatform(System.Runtime.InteropServices.OSPlatform.Linux)) Then
-            p.StartInfo.FileName = "xdg-open"
-            p.StartInfo.ArgumentList.Add(aFile)
+            If (System.Runtime.InteropServices.RuntimeInformation.IsOSPlatform(System.Runtime.InteropServices.OSPlatform.Linux)) Then
+                p.StartInfo.FileName = "xdg-open"
+                p.StartInfo.ArgumentList.Add(aFile)
 
 
-        ElseIf (System.Runtime.InteropServices.RuntimeInformation.IsOSPlatform(System.Runtime.InteropServices.OSPlatform.OSX)) Then
-            p.StartInfo.FileName = "open"
-            p.StartInfo.ArgumentList.Add(aFile)
+            ElseIf (System.Runtime.InteropServices.RuntimeInformation.IsOSPlatform(System.Runtime.InteropServices.OSPlatform.OSX)) Then
+                p.StartInfo.FileName = "open"
+                p.StartInfo.ArgumentList.Add(aFile)
 
-        ElseIf (System.Runtime.InteropServices.RuntimeInformation.IsOSPlatform(System.Runtime.InteropServices.OSPlatform.Windows)) Then
-            p.StartInfo.UseShellExecute = True
-            p.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
-            p.StartInfo.WorkingDirectory = System.IO.Path.GetDirectoryName(aFile)
-            p.StartInfo.FileName = aFile
-            p.StartInfo.Verb = "OPEN"
-        End If
-        MyLog.Logger.Info("Starting " & p.StartInfo.FileName)
-        p.Start()
+            ElseIf (System.Runtime.InteropServices.RuntimeInformation.IsOSPlatform(System.Runtime.InteropServices.OSPlatform.Windows)) Then
+                p.StartInfo.UseShellExecute = True
+                p.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
+                p.StartInfo.WorkingDirectory = System.IO.Path.GetDirectoryName(aFile)
+                p.StartInfo.FileName = aFile
+                p.StartInfo.Verb = "OPEN"
+            End If
+            MyLog.Logger.Info("Starting " & p.StartInfo.FileName)
+            p.Start()
+        End Using
     End Sub
 End Module
