@@ -31,7 +31,8 @@ Public Class ExtractTests
             s.WriteMail("sub/m1", "via question mark")
             s.WriteMail("sub/other", "via variable")
             s.Env("MAILS") = Path.Combine(s.Work, "sub")
-            Dim r = s.Run("-nd", "sub/m?.eml", "%MAILS%/other.eml")
+            ' A folder that does not exist adds nothing.
+            Dim r = s.Run("-nd", "missing/m1.eml", "sub/m?.eml", "%MAILS%/other.eml")
             Assert.Contains("Processed files are n. 2", r.Out)
             Assert.Contains("via question mark", s.ReadWork("sub/m1.txt"))
             Assert.Contains("via variable", s.ReadWork("sub/other.txt"))
