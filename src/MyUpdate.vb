@@ -53,8 +53,12 @@ Module MyUpdate
             ' Waits at most 850 ms. Any failure is shown shortened to 52 characters plus "...",
             ' logged, and reported as "0.0.0".
             webRequest.Timeout = 850
-            Dim response As System.Net.HttpWebResponse = CType(webRequest.GetResponse, System.Net.HttpWebResponse)
-            ret = New System.IO.StreamReader(response.GetResponseStream).ReadToEnd
+            Using response As System.Net.HttpWebResponse = CType(webRequest.GetResponse, System.Net.HttpWebResponse),
+                  reader As New System.IO.StreamReader(response.GetResponseStream)
+                ret = reader.ReadToEnd
+            End Using
+            ' Text that is not a version number fails here as well.
+            System.Version.Parse(ret)
             Return ret
         Catch ex As Exception
             MyConsole.WriteError(STRINGS.UpdateError + aURL + " - " + HeadAndTail(ex.ToString, 52))

@@ -52,10 +52,12 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Public Sub MissingFile_GivesErrorAndTheRunGoesOn()
-        Dim r = RunAgainstSite(Nothing)
-        Assert.Contains("! Error updating from site http://downloads.example/uneml.latest", r.Err)
-        Assert.Contains("Extracted files are n. 2", r.Out)
+    Public Sub MissingFileOrNoVersion_GivesErrorAndTheRunGoesOn()
+        For Each latest In {Nothing, "Not Found"}
+            Dim r = RunAgainstSite(latest)
+            Assert.Contains("! Error updating from site http://downloads.example/uneml.latest", r.Err)
+            Assert.Contains("Extracted files are n. 2", r.Out)
+        Next
     End Sub
 
 End Class
