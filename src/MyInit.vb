@@ -25,13 +25,14 @@ Module MyInit
         cDocAppPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), cAppName)
         Try
             ' If the folder cannot be created, the error is shown and the app waits for Enter,
-            ' then continues with paths that point inside the missing folder.
+            ' then ends with exit code -1.
             If Not System.IO.Directory.Exists(cDocAppPath) Then
                 System.IO.Directory.CreateDirectory(cDocAppPath)
             End If
         Catch ex As Exception
             MyConsole.WriteError(STRINGS.Main_BLOCKINGERRORCREATINGDIRCTORY + cDocAppPath + System.Environment.NewLine + ex.ToString())
             Console.ReadLine()
+            Environment.Exit(-1)
         End Try
 
         ' Reassigning here turns each documentation path into an absolute path inside cDocAppPath,
@@ -54,20 +55,21 @@ Module MyInit
         ' returns True in that case as well.
         If Not System.IO.File.Exists(sDestFile) Then
             Try
-                Dim theStream As System.IO.Stream = System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(sResourceName)
-                ' A missing resource is only logged, and control then reaches the final Return
-                ' True.
-                If (theStream IsNot Nothing) Then
-                    ' il file esiste in risorsa
-                    Using outputStream As IO.FileStream = System.IO.File.Create(sDestFile)
-                        theStream.CopyTo(outputStream)
-                        MyLog.Logger.Info("OK copy " & sDestFile)
-                        Return True
-                    End Using
-                Else
-                    ' non ho trovato il file come risorsa, brutto segno...
-                    MyLog.Logger.Error(STRINGS.FileGenericError + sDestFile)
-                End If
+                Using theStream As System.IO.Stream = System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(sResourceName)
+                    ' A missing resource is only logged, and control then reaches the final Return
+                    ' True.
+                    If (theStream IsNot Nothing) Then
+                        ' il file esiste in risorsa
+                        Using outputStream As IO.FileStream = System.IO.File.Create(sDestFile)
+                            theStream.CopyTo(outputStream)
+                            MyLog.Logger.Info("OK copy " & sDestFile)
+                            Return True
+                        End Using
+                    Else
+                        ' non ho trovato il file come risorsa, brutto segno...
+                        MyLog.Logger.Error(STRINGS.FileGenericError + sDestFile)
+                    End If
+                End Using
             Catch ex As Exception
                 MyLog.Logger.Error(STRINGS.FileGenericError + sDestFile + Environment.NewLine + ex.ToString())
                 Return False
