@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 8 to 11, 13 and 14: the first start, the switches that open files and the Italian texts.
+''' The first start, the switches that open files and the Italian texts.
 ''' Without a desktop, xdg-open hands a file to the command in BROWSER, so BROWSER=cat prints it.
 ''' </summary>
 Public Class DocumentsTests

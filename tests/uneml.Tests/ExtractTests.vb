@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 6 and 15: what a run on .eml files saves, prints and logs.</summary>
+''' <summary>What a run on .eml files saves, prints and logs.</summary>
 Public Class ExtractTests
 
     <Fact>

@@ -3,7 +3,7 @@ Public Class UpdateSiteCollection
 End Class
 
 ''' <summary>
-''' Job 12: the update check at every start, against the stand-in for the download site, reached
+''' The update check at every start, against the stand-in for the download site, reached
 ''' through http_proxy. These run alone, because the check waits at most 850 ms. BROWSER=true keeps
 ''' the one-in-ten opening of the site from starting anything.
 ''' </summary>
