@@ -25,7 +25,7 @@ Module MyArgsSwitches
                 End If
             End If
             If theArg.Equals("--license") Then
-                Dim theFile As Object
+                Dim theFile As String
                 ' An Italian installed UI culture picks the Italian license, and every other
                 ' language gets the English one. These paths come from MyInit.InitVars and stay
                 ' bare file names if it has not run.
@@ -38,11 +38,11 @@ Module MyArgsSwitches
                     MyShell.ShellOpen(theFile)
                     MyConsole.ExitApp()
                 Else
-                    MyConsole.ExitAppWithErrorMsg(STRINGS.FileNotExists.ToString & theFile)
+                    MyConsole.ExitAppWithErrorMsg(STRINGS.FileNotExists & theFile)
                 End If
             End If
             If theArg.Equals("--readme") Then
-                Dim theFile As Object
+                Dim theFile As String
                 ' The same rule as for the license applies here: only an "it" culture gets
                 ' LEGGIMI.html.
                 If System.Globalization.CultureInfo.InstalledUICulture.TwoLetterISOLanguageName = "it" Then
@@ -54,7 +54,7 @@ Module MyArgsSwitches
                     MyShell.ShellOpen(theFile)
                     MyConsole.ExitApp()
                 Else
-                    MyConsole.ExitAppWithErrorMsg(STRINGS.FileNotExists.ToString & theFile)
+                    MyConsole.ExitAppWithErrorMsg(STRINGS.FileNotExists & theFile)
                 End If
             End If
             If theArg.Equals("--openopt") OrElse theArg.Equals("-oo") Then
@@ -65,7 +65,7 @@ Module MyArgsSwitches
                     MyShell.ShellOpen(theFileWithPath)
                     MyConsole.ExitApp()
                 Else
-                    MyConsole.ExitAppWithErrorMsg(STRINGS.FileNotExists.ToString & theFileWithPath)
+                    MyConsole.ExitAppWithErrorMsg(STRINGS.FileNotExists & theFileWithPath)
                 End If
             End If
 

@@ -3,22 +3,22 @@ Module MyInit
     ''' These start as bare names and become full paths under the user's Documents folder only once
     ''' InitVars has run.
     ''' </summary>
-    Public cAppName As Object = Reflection.Assembly.GetExecutingAssembly().GetName().Name
-    Public cDocAppPath As Object = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), cAppName)
+    Public cAppName As String = Reflection.Assembly.GetExecutingAssembly().GetName().Name
+    Public cDocAppPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), cAppName)
 
-    Public readmehtm_FILE As Object = "README.html"
+    Public readmehtm_FILE As String = "README.html"
     ''' <summary>
     ''' Manifest resource names carry the root namespace prefix "uneml." in front of the embedded
     ''' file name.
     ''' </summary>
-    Public readmehtm_RES As Object = "uneml.README.html"
-    Public leggimihtm_FILE As Object = "LEGGIMI.html"
-    Public leggimihtm_RES As Object = "uneml.LEGGIMI.html"
+    Public readmehtm_RES As String = "uneml.README.html"
+    Public leggimihtm_FILE As String = "LEGGIMI.html"
+    Public leggimihtm_RES As String = "uneml.LEGGIMI.html"
 
-    Public licenza_FILE As Object = "licenza.txt"
-    Public licenza_RES As Object = "uneml.licenza.txt"
-    Public license_FILE As Object = "license.txt"
-    Public license_RES As Object = "uneml.license.txt"
+    Public licenza_FILE As String = "licenza.txt"
+    Public licenza_RES As String = "uneml.licenza.txt"
+    Public license_FILE As String = "license.txt"
+    Public license_RES As String = "uneml.license.txt"
 
     Public Sub InitVars()
         cAppName = Reflection.Assembly.GetExecutingAssembly().GetName().Name
@@ -82,10 +82,10 @@ Module MyInit
         Dim result As Boolean = False ' vero alla fine qualcosa e' stato copiato
         ' Or, unlike OrElse, evaluates every call, so all four files are attempted; the result is
         ' False only when all four copies throw.
-        result = result Or CopyResourceStreamToFileIfNeeded(CType(readmehtm_FILE, String), CType(readmehtm_RES, String))
-        result = result Or CopyResourceStreamToFileIfNeeded(CType(leggimihtm_FILE, String), CType(leggimihtm_RES, String))
-        result = result Or CopyResourceStreamToFileIfNeeded(CType(license_FILE, String), CType(license_RES, String))
-        result = result Or CopyResourceStreamToFileIfNeeded(CType(licenza_FILE, String), CType(licenza_RES, String))
+        result = result Or CopyResourceStreamToFileIfNeeded(readmehtm_FILE, readmehtm_RES)
+        result = result Or CopyResourceStreamToFileIfNeeded(leggimihtm_FILE, leggimihtm_RES)
+        result = result Or CopyResourceStreamToFileIfNeeded(license_FILE, license_RES)
+        result = result Or CopyResourceStreamToFileIfNeeded(licenza_FILE, licenza_RES)
         Return result
     End Function
 
