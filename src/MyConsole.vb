@@ -20,10 +20,10 @@ Module MyConsole
     End Sub
 
     Public Sub ShowTitle()
-        Dim a As String = Reflection.Assembly.GetExecutingAssembly.GetName.Name.ToString
-        Dim b As String = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
+        Dim appName As String = Reflection.Assembly.GetExecutingAssembly.GetName.Name
+        Dim appVersion As String = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
         WriteLine("**************************************************************************************")
-        WriteLine("*** " & a & " - " & b)
+        WriteLine("*** " & appName & " - " & appVersion)
         WriteLine(STRINGS.ConsoleCopyright)
         WriteLine("**************************************************************************************")
     End Sub
