@@ -1,4 +1,3 @@
-Imports NLog.LayoutRenderers.Wrappers
 Module MyUpdate
 
     Public APPNAME As String = "uneml"
@@ -41,9 +40,9 @@ Module MyUpdate
     End Sub
 
     Public Function FoundNewVersion(SiteVersion As String, AppVersion As String) As Boolean
-        Dim testV As System.Version = New System.Version(SiteVersion)
+        Dim siteV As System.Version = New System.Version(SiteVersion)
         Dim appV As System.Version = New System.Version(AppVersion)
-        Return appV.CompareTo(testV) = -1
+        Return appV.CompareTo(siteV) = -1
     End Function
 
     Public Function GetSiteVersion(aURL As String) As String
