@@ -10,8 +10,7 @@ Module MyShell
         Dim a As String = Environment.ExpandEnvironmentVariables(arg)
         Dim path As String = System.IO.Path.GetDirectoryName(a)
         If path.Length = 0 Then
-            path = "."
-            path = System.IO.Path.GetFullPath(path)
+            path = System.IO.Path.GetFullPath(".")
         End If
         Dim fp = System.IO.Path.GetFileName(a)
         Dim f = System.IO.Path.Combine(path, fp)
@@ -32,8 +31,7 @@ Module MyShell
             Dim a As String = Environment.ExpandEnvironmentVariables(arg)
             Dim path As String = System.IO.Path.GetDirectoryName(a)
             If path.Length = 0 Then
-                path = "."
-                path = System.IO.Path.GetFullPath(path)
+                path = System.IO.Path.GetFullPath(".")
             End If
 
             Dim fp = System.IO.Path.GetFileName(a)
